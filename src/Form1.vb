@@ -168,7 +168,7 @@ Public Class Form1
         ' before the loop.
         Verarbeitungstyp = "HOST"
 
-        resultdata.Columns.Clear()
+        resultdata.Reset()
         resultdata.Columns.Add("Mailid")
 
 
