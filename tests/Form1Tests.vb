@@ -53,10 +53,10 @@ Public Class Form1Tests
             Dim cmd As New OdbcCommand("CREATE TABLE " & table & " (id int, name varchar(20))", conn)
             cmd.ExecuteNonQuery()
             cmd.CommandText = "INSERT INTO " & table & " VALUES (?, ?)"
-            For Each name In {"eins", "zwei"}
+            For id = 1 To 2
                 cmd.Parameters.Clear()
-                cmd.Parameters.AddWithValue("id", cmd.Parameters.Count + If(name = "eins", 1, 2))
-                cmd.Parameters.AddWithValue("name", name)
+                cmd.Parameters.AddWithValue("id", id)
+                cmd.Parameters.AddWithValue("name", {"eins", "zwei"}(id - 1))
                 cmd.ExecuteNonQuery()
             Next
             Try
