@@ -172,22 +172,26 @@ Public Class Form1
         resultdata.Columns.Add("Mailid")
 
 
-        Dim dso As New DataSet
-        dso.ReadXml(lblxmlfile.Text)
-        ProgressBar1.Minimum = 0
-        ProgressBar1.Maximum = dso.Tables(0).Rows.Count
-        ProgressBar1.Value = 0
-        i = 0
-        ' Only the first table of the XML file is checked.
-        For Each r As DataRow In dso.Tables(0).Rows ' alle Xml - Datensätze
-            Check_Dokumentid(r)
-            i = i + 1
-            lblprogress.Text = i.ToString() + " / " + dso.Tables(0).Rows.Count.ToString()
-            ProgressBar1.Value = i
-            ' Keeps the progress bar and label repainting during the loop.
-            Application.DoEvents()
-        Next
-        DataGridView1.DataSource = resultdata
+        Try
+            Dim dso As New DataSet
+            dso.ReadXml(lblxmlfile.Text)
+            ProgressBar1.Minimum = 0
+            ProgressBar1.Maximum = dso.Tables(0).Rows.Count
+            ProgressBar1.Value = 0
+            i = 0
+            ' Only the first table of the XML file is checked.
+            For Each r As DataRow In dso.Tables(0).Rows ' alle Xml - Datensätze
+                Check_Dokumentid(r)
+                i = i + 1
+                lblprogress.Text = i.ToString() + " / " + dso.Tables(0).Rows.Count.ToString()
+                ProgressBar1.Value = i
+                ' Keeps the progress bar and label repainting during the loop.
+                Application.DoEvents()
+            Next
+            DataGridView1.DataSource = resultdata
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
 
     End Sub
 

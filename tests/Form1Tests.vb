@@ -121,7 +121,9 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Sub HostCheck_ListsMissingIds_EachRunOnlyItsOwn()
+    Sub HostCheck_ListsMissingIds_EachRunOnlyItsOwn_OrShowsError()
+        Assert.Contains("[Filename]", Click(form, "Button3").Single())
+
         Dim ids = {1, 2, 3}.Select(Function(n) Guid.NewGuid().ToString("N")).ToArray()
         Using conn As New SqlConnection(HostConnection)
             conn.Open()
