@@ -77,24 +77,25 @@ Public Class Form1
             ' previous result. dt is also what Export XML writes.
             dt.Rows.Clear()
             dt.Columns.Clear()
-            Dim Conn As New System.Data.Odbc.OdbcConnection
-            Dim dss As New DataSet
+            Using Conn As New System.Data.Odbc.OdbcConnection
+                Dim dss As New DataSet
 
-            Conn.ConnectionString = TextBox1.Text
-            Conn.Open()
+                Conn.ConnectionString = TextBox1.Text
+                Conn.Open()
 
-            Dim da As New OdbcDataAdapter("", Conn)
-            Dim cmd As New OdbcCommand
-            cmd.Connection = Conn
-            cmd.CommandType = CommandType.Text
-            cmd.CommandText = TextBox2.Text
+                Dim da As New OdbcDataAdapter("", Conn)
+                Dim cmd As New OdbcCommand
+                cmd.Connection = Conn
+                cmd.CommandType = CommandType.Text
+                cmd.CommandText = TextBox2.Text
 
-            da.SelectCommand = cmd
-            da.Fill(dt)
+                da.SelectCommand = cmd
+                da.Fill(dt)
 
-            DataGridView1.DataSource = dt
+                DataGridView1.DataSource = dt
 
-            Conn.Close()
+                Conn.Close()
+            End Using
 
             MsgBox("OK")
         Catch ex As Exception
@@ -106,16 +107,17 @@ Public Class Form1
         Try
             MsgBox("Start")
 
-            Dim Conn As New System.Data.Odbc.OdbcConnection
-            Conn.ConnectionString = TextBox1.Text
-            Dim cmd As New OdbcCommand
-            cmd.Connection = Conn
-            cmd.CommandType = CommandType.Text
-            cmd.CommandText = TextBox2.Text
+            Using Conn As New System.Data.Odbc.OdbcConnection
+                Conn.ConnectionString = TextBox1.Text
+                Dim cmd As New OdbcCommand
+                cmd.Connection = Conn
+                cmd.CommandType = CommandType.Text
+                cmd.CommandText = TextBox2.Text
 
-            Conn.Open()
-            cmd.ExecuteNonQuery()
-            Conn.Close()
+                Conn.Open()
+                cmd.ExecuteNonQuery()
+                Conn.Close()
+            End Using
 
             MsgBox("OK")
         Catch ex As Exception
