@@ -191,7 +191,7 @@ Partial Class Form1
         '
         'OpenFileDialog2
         '
-        Me.OpenFileDialog2.FileName = "OpenFileDialog2"
+        Me.OpenFileDialog2.FileName = ""
         '
         'Button1
         '
