@@ -126,18 +126,22 @@ Public Class Form1
     End Sub
 
     Private Sub Button6_Click(sender As System.Object, e As System.EventArgs) Handles Button6.Click
-        Dim sfd As New SaveFileDialog
-        sfd.ShowDialog()
+        Try
+            Dim sfd As New SaveFileDialog
+            sfd.ShowDialog()
 
-        ' A cancelled dialog leaves FileName empty, so nothing is written.
-        If Not sfd.FileName = "" Then
+            ' A cancelled dialog leaves FileName empty, so nothing is written.
+            If Not sfd.FileName = "" Then
 
-            Dim ds1 As New DataSet
-            ' A copy is added because a DataTable can belong to only one DataSet. dt itself stays
-            ' free for later exports.
-            ds1.Tables.Add(dt.Copy)
-            ds1.WriteXml(sfd.FileName)
-        End If
+                Dim ds1 As New DataSet
+                ' A copy is added because a DataTable can belong to only one DataSet. dt itself stays
+                ' free for later exports.
+                ds1.Tables.Add(dt.Copy)
+                ds1.WriteXml(sfd.FileName)
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub ComboBox1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged

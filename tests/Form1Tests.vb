@@ -70,6 +70,7 @@ Public Class Form1Tests
                 Dim ds As New DataSet
                 ds.ReadXml(export)
                 Assert.Equal("zwei", ds.Tables(0).Rows(1)("name"))
+                Assert.Contains("missing", Click(form, "Button6", Path.Combine(folder, "missing", "export.xml")).Single())
                 Click(form, "Button6", Path.Combine(folder, "cancelled.xml"), False)
                 Assert.False(File.Exists(Path.Combine(folder, "cancelled.xml")))
 
