@@ -78,7 +78,6 @@ Public Class Form1
             dt.Rows.Clear()
             dt.Columns.Clear()
             Using Conn As New System.Data.Odbc.OdbcConnection
-                Dim dss As New DataSet
 
                 Conn.ConnectionString = TextBox1.Text
                 Conn.Open()
@@ -208,7 +207,6 @@ Public Class Form1
     Function Check_Dokumentid(ByVal r As DataRow) As Boolean
         Dim sql As String
         Dim sdat As SqlDataAdapter
-        Dim sds As New DataSet
         Dim scmd As New SqlCommand
         Dim newrow As DataRow
         ' Proof, if a record exists in hostdb
