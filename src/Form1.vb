@@ -16,7 +16,7 @@ Public Class Form1
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Rows of the configured table whose second column matches the Name setting put their
         ' first column into TextBox1. With several matches, the last one wins.
-        ds.ReadXml(My.Settings.ConfigFile.ToString())
+        ds.ReadXml(My.Settings.ConfigFile)
         For Each dr As DataRow In ds.Tables(My.Settings.Tablename).Rows
             If dr(1) = My.Settings.Name Then
                 TextBox1.Text = dr(0)
